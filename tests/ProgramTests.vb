@@ -11,6 +11,7 @@ Public Class ProgramTests
         Do
             line = program.StandardOutput.ReadLine()
         Loop Until line Is Nothing OrElse line.StartsWith("Started Listening on Port")
+        Task.Run(Function() program.StandardOutput.ReadToEnd()) ' a closed pipe would stop the program's next write
         Return line
     End Function
 

@@ -32,7 +32,7 @@ Module Program
                     Dim delimiters() As Char = {"="c}
                     Dim parsedVals() As String = arg.Split(delimiters, 2)
                     If parsedVals(0) = "listenport" Then
-                        If IsNumeric(parsedVals(1)) Then
+                        If IsNumeric(parsedVals(1)) AndAlso Val(parsedVals(1)) <= IPEndPoint.MaxPort Then
                             PortOut = parsedVals(1)
                         End If
                     End If
@@ -64,7 +64,7 @@ Module Program
             'Get the data from the connection
             textin = ""
             If DOTNET = True Then
-                textin = r.ReadLine()
+                textin = If(r.ReadLine(), "")
                 textin = EnDeCrypt(textin)
             Else
                 Try
@@ -76,16 +76,17 @@ Module Program
                     textin = EnDeCrypt(textin.Trim(Chr(254), ControlChars.Cr, ControlChars.Lf))
                 Catch ex As Exception
                     Console.WriteLine("Error on read. Ex:" + ex.Message)
+                    textin = ""
                 End Try
                 Console.WriteLine("here1")
                 Console.WriteLine("here")
             End If
 
-            If textin.Substring(0, 3) = "CMD" Then
+            If Left(textin, 3) = "CMD" Then
                 Dim command As String = textin.Substring(3)
                 Console.WriteLine(Left(command, 5))
-                Dim cmd As String = command.Substring(0, 5).Trim(" "c)
-                Dim value As String = command.Substring(5)
+                Dim cmd As String = Left(command, 5).Trim(" "c)
+                Dim value As String = Mid(command, 6)
                 Dim delimeters() As Char = {"|"c}
                 Dim parsedVals() As String
                 Select Case cmd
@@ -131,6 +132,7 @@ Module Program
                     Case "SHWQR"
                         'Display MFA Setup Code QR Code
                         parsedVals = value.Split(delimeters, 3)
+                        ReDim Preserve parsedVals(2)
                         'Display Form.
                         Timer1.Enabled = False
                         Dim myform = New frmQRDisplay()
@@ -174,6 +176,16 @@ Module Program
                             Console.WriteLine("Less than graceful Client.Close: [Error Suppressed]")
                         End Try
 
+                    Case Else
+                        Console.WriteLine("Received Unknown: " + textin)
+                        Try
+                            Dim EncryptResults As String = EnDeCrypt("FAIL")
+                            w.WriteLine(EncryptResults)
+                            w.Flush()
+                        Catch ex As Exception
+                            Console.WriteLine(ex.ToString)
+                            Console.WriteLine("Error With w.Writeline: " + ex.ToString)
+                        End Try
                 End Select
             Else
                 Console.WriteLine("Received Unknown: " + textin)
@@ -228,7 +240,7 @@ Module Program
         Return packet
     End Function
     Private Function IsNumeric(value As String) As Boolean
-        Return value.All(AddressOf Char.IsNumber)
+        Return value.All(Function(c) c >= "0"c AndAlso c <= "9"c)
     End Function
 
     Private Sub OnTimerEvent(sender As Object, e As EventArgs)

@@ -69,7 +69,7 @@ Module Program
             Else
                 Try
                     Do
-                        s = Chr(stream.ReadByte()).ToString
+                        s = Chr(stream.ReadByte())
                         textin &= s
                     Loop Until s = Chr(254) ' NOTE! this is checking the encrypted data for the fin value.
 
@@ -232,9 +232,9 @@ Module Program
         For lCtr = 1 To lLen
 
             inValue = Asc(DataIn.Substring(lCtr - 1, 1))
-            lKey = Asc(key.Substring(lCtr Mod key.Length + 1 - 1, 1))
+            lKey = Asc(key.Substring(lCtr Mod key.Length, 1))
             TotVal = (inValue Xor lKey)
-            packet &= Chr(TotVal).ToString
+            packet &= Chr(TotVal)
         Next lCtr
         Console.WriteLine("EnDeCrypt Results length = " + packet.Length.ToString)
         Return packet
